@@ -591,7 +591,8 @@ Public Class EasyShutDownScheduler
 
 	''' <summary>
 	''' Uses the same Enabled guard as Minutes/Hours. The In branch of the In/At handler disables
-	''' this combo before resetting it to Today, so that reset does not rebuild the time lists.
+	''' this combo before resetting it to Today, so that reset does not rebuild the time lists, and
+	''' stores "today" for it, as the At branch then shows the today list.
 	''' </summary>
 	Private Sub EasyShutDownSchedulerTodayOrTomorrowComboBox_SelectedIndexChange(ByVal Sender As Object, ByVal e As EventArgs) Handles EasyShutDownSchedulerTodayOrTomorrowComboBox.SelectedIndexChanged
 
@@ -761,6 +762,7 @@ Public Class EasyShutDownScheduler
 				End If
 
 				GloballyAccessibleInAtStatus = "in"
+				GloballyAccessibleTodayTomorrowStatus = "today"
 
 			End If
 
@@ -818,6 +820,7 @@ Public Class EasyShutDownScheduler
 				End If
 
 				GloballyAccessibleInAtStatus = "at"
+				GloballyAccessibleMinutesOrHoursStatus = "minutes"
 
 			End If
 
@@ -827,8 +830,8 @@ Public Class EasyShutDownScheduler
 
 	''' <summary>
 	''' Acts only while the combo is enabled, so resets made while it is hidden (At mode, Abort) do
-	''' not swap the number combos. The stored status then still says which number combo was last
-	''' shown, and the swap happens when In mode enables the combo again.
+	''' not swap the number combos. The At branch of the In/At handler, which resets this combo to
+	''' Minutes while hidden, stores "minutes", as the In branch then shows the minutes list.
 	''' </summary>
 	Private Sub EasyShutDownSchedulerInMinutesOrHoursComboBox_SelectedIndexChange(ByVal Sender As Object, ByVal e As EventArgs) Handles EasyShutDownSchedulerInMinutesOrHoursComboBox.SelectedIndexChanged
 
