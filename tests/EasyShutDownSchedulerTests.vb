@@ -39,12 +39,11 @@ Public Class EasyShutDownSchedulerTests
 
 	End Function
 
-	Shared Function Choose(ByVal Form As EasyShutDownScheduler, ByVal Name As String, ByVal Item As String) As ComboBox
+	Shared Sub Choose(ByVal Form As EasyShutDownScheduler, ByVal Name As String, ByVal Item As String)
 
 		Combo(Form, Name).SelectedIndex = Combo(Form, Name).FindStringExact(Item)
-		Return Combo(Form, Name)
 
-	End Function
+	End Sub
 
 	''' <summary>
 	''' Runs the action, closes the message box it shows and returns the box's caption.
@@ -211,9 +210,10 @@ Public Class EasyShutDownSchedulerTests
 		Dim ExpectedSeconds As Double = (Date.Today.AddDays(1).AddHours(1) - Now).TotalSeconds
 
 		Assert.Equal("Shut Down Successfully Scheduled.", Commit(Form))
-		Assert.Equal("-a", ShutDownCalls(0))
-		Assert.EndsWith(ScheduledComment, ShutDownCalls(1))
-		Assert.InRange(SecondsOf(ShutDownCalls(1)), ExpectedSeconds - 3, ExpectedSeconds + 3)
+		Dim Calls As String() = ShutDownCalls()
+		Assert.Equal("-a", Calls(0))
+		Assert.EndsWith(ScheduledComment, Calls(1))
+		Assert.InRange(SecondsOf(Calls(1)), ExpectedSeconds - 3, ExpectedSeconds + 3)
 
 	End Sub
 
@@ -225,8 +225,9 @@ Public Class EasyShutDownSchedulerTests
 		Choose(Form, "InAt", "At")
 
 		Assert.Equal("Shut Down Successfully Scheduled.", Commit(Form))
-		Assert.StartsWith("-r -f -t ", ShutDownCalls(1))
-		Assert.InRange(SecondsOf(ShutDownCalls(1)), 1, 300)
+		Dim Calls As String() = ShutDownCalls()
+		Assert.StartsWith("-r -f -t ", Calls(1))
+		Assert.InRange(SecondsOf(Calls(1)), 1, 300)
 
 	End Sub
 
