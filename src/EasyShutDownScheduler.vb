@@ -299,8 +299,13 @@ Public Class EasyShutDownScheduler
 
 						' The "HH:mm" slot text is joined to the date with ":00" and parsed, so
 						' "21:35" becomes today's date plus " 21:35:00". Tomorrow uses the next
-						' calendar day's date.
-						ShutDownDateTime = Convert.ToDateTime(Now.ToString("yyyy-MM-dd") & " " & EasyShutDownSchedulerAtTimeTodayComboBox.GetItemText(EasyShutDownSchedulerAtTimeTodayComboBox.SelectedItem).ToString.ToLower & ":00")
+						' calendar day's date. After 23:55 the today list is empty, so the time stays
+						' at now and is refused below as passed.
+						If EasyShutDownSchedulerAtTimeTodayComboBox.Items.Count > 0 Then
+
+							ShutDownDateTime = Convert.ToDateTime(Now.ToString("yyyy-MM-dd") & " " & EasyShutDownSchedulerAtTimeTodayComboBox.GetItemText(EasyShutDownSchedulerAtTimeTodayComboBox.SelectedItem).ToString.ToLower & ":00")
+
+						End If
 
 					Else
 
@@ -368,13 +373,14 @@ Public Class EasyShutDownScheduler
 								Dim ProcessToRunShutDown As New Process
 								ProcessToRunShutDown.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
 								ProcessToRunShutDown.StartInfo.CreateNoWindow = True
-								' The success message follows whenever the process started and
-								' exited; its exit code is not read.
+								' A non-zero exit code (e.g. missing rights) means nothing was
+								' scheduled, and is thrown to the failure path below.
 								ProcessToRunShutDown.StartInfo.UseShellExecute = True
 								ProcessToRunShutDown.StartInfo.FileName = "shutdown.exe"
 								ProcessToRunShutDown.StartInfo.Arguments = ShutDownParameters
 								ProcessToRunShutDown.Start()
 								ProcessToRunShutDown.WaitForExit()
+								If ProcessToRunShutDown.ExitCode <> 0 Then Throw New Exception("shutdown.exe exited with code " & ProcessToRunShutDown.ExitCode)
 
 								MessageBox.Show("Shut down successfully scheduled." & vbNewLine & vbNewLine & "Please remember to save your work!", "Shut Down Successfully Scheduled.", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
@@ -670,7 +676,8 @@ Public Class EasyShutDownScheduler
 
 	''' <summary>
 	''' Uses the same 288 five-minute slots, but keeps only those later than now, so at 21:32 the
-	''' list starts at 21:35. It is rebuilt whenever At or Today is chosen, so it follows the clock.
+	''' list starts at 21:35, and after 23:55 it stays empty. It is rebuilt whenever At or Today is
+	''' chosen, so it follows the clock.
 	''' </summary>
 	Private Sub EasyShutDownSchedulerAtTimeTodayComboBoxDoDataBind()
 
@@ -697,8 +704,12 @@ Public Class EasyShutDownScheduler
 
 		Next
 
-		EasyShutDownSchedulerAtTimeTodayComboBox.SelectedIndex = 0
-		EasyShutDownSchedulerAtTimeTodayComboBox.SelectedValue = EasyShutDownSchedulerAtTimeTodayOptionDefaultSelection
+		If EasyShutDownSchedulerAtTimeTodayComboBox.Items.Count > 0 Then
+
+			EasyShutDownSchedulerAtTimeTodayComboBox.SelectedIndex = 0
+			EasyShutDownSchedulerAtTimeTodayComboBox.SelectedValue = EasyShutDownSchedulerAtTimeTodayOptionDefaultSelection
+
+		End If
 
 	End Sub
 

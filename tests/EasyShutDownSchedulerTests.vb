@@ -242,6 +242,13 @@ Public Class EasyShutDownSchedulerTests
 		Assert.Equal("Problem Scheduling Shut Down!", Commit(Form))
 		AssertStartUpChoices(Form)
 
+		' After 23:55 no slot is left today.
+		Choose(Form, "InAt", "At")
+		Combo(Form, "AtTimeToday").Items.Clear()
+
+		Assert.Equal("Problem Scheduling Shut Down!", Commit(Form))
+		AssertStartUpChoices(Form)
+
 		Choose(Form, "InAt", "At")
 		GetType(EasyShutDownScheduler).GetField("GloballyAccessibleEasyShutDownSchedulerStartUpDateTime", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Form, Now.AddDays(-1))
 
