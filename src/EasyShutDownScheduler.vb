@@ -225,12 +225,12 @@ Public Class EasyShutDownScheduler
 
 		' Every branch compares the displayed item text in lower case, so renaming an item in the
 		' combo lists changes which branch runs.
-		If EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToString.ToLower <> "abort" Then
+		If EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToLower <> "abort" Then
 
 			Dim ShutDownParameters As String = ""
 			Dim SecondsTillShutDown As Integer = 0
 
-			If EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToString.ToLower = "restart" Then
+			If EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToLower = "restart" Then
 
 				ShutDownParameters += "-r"
 
@@ -250,15 +250,15 @@ Public Class EasyShutDownScheduler
 
 			ShutDownParameters += " "
 
-			If EasyShutDownSchedulerInAtComboBox.GetItemText(EasyShutDownSchedulerInAtComboBox.SelectedItem).ToString.ToLower = "in" Then ' -t xx
+			If EasyShutDownSchedulerInAtComboBox.GetItemText(EasyShutDownSchedulerInAtComboBox.SelectedItem).ToLower = "in" Then ' -t xx
 
-				If EasyShutDownSchedulerInMinutesOrHoursComboBox.GetItemText(EasyShutDownSchedulerInMinutesOrHoursComboBox.SelectedItem).ToString.ToLower = "minutes" Then
+				If EasyShutDownSchedulerInMinutesOrHoursComboBox.GetItemText(EasyShutDownSchedulerInMinutesOrHoursComboBox.SelectedItem).ToLower = "minutes" Then
 
 					Try
 
 						' Minutes become seconds, so "45" gives 2700. A failure leaves the count
 						' at 0, which the checks below turn into a form reset.
-						SecondsTillShutDown = Integer.Parse(EasyShutDownSchedulerInMinutesNumbersComboBox.GetItemText(EasyShutDownSchedulerInMinutesNumbersComboBox.SelectedItem).ToString.ToLower)*60
+						SecondsTillShutDown = Integer.Parse(EasyShutDownSchedulerInMinutesNumbersComboBox.GetItemText(EasyShutDownSchedulerInMinutesNumbersComboBox.SelectedItem).ToLower)*60
 
 					Catch ProblemParsingIntoSecondsTillShutDownFromMinutes As Exception
 
@@ -273,7 +273,7 @@ Public Class EasyShutDownScheduler
 					Try
 
 						' Hours become seconds, so "24" gives 86400.
-						SecondsTillShutDown = Integer.Parse(EasyShutDownSchedulerInHoursNumbersComboBox.GetItemText(EasyShutDownSchedulerInHoursNumbersComboBox.SelectedItem).ToString.ToLower)*3600
+						SecondsTillShutDown = Integer.Parse(EasyShutDownSchedulerInHoursNumbersComboBox.GetItemText(EasyShutDownSchedulerInHoursNumbersComboBox.SelectedItem).ToLower)*3600
 
 					Catch ProblemParsingIntoSecondsTillShutDownFromHours As Exception
 
@@ -295,7 +295,7 @@ Public Class EasyShutDownScheduler
 
 					Dim ShutDownDateTime As DateTime = Now
 
-					If EasyShutDownSchedulerTodayOrTomorrowComboBox.GetItemText(EasyShutDownSchedulerTodayOrTomorrowComboBox.SelectedItem).ToString.ToLower = "today" Then
+					If EasyShutDownSchedulerTodayOrTomorrowComboBox.GetItemText(EasyShutDownSchedulerTodayOrTomorrowComboBox.SelectedItem).ToLower = "today" Then
 
 						' The "HH:mm" slot text is joined to the date with ":00" and parsed, so
 						' "21:35" becomes today's date plus " 21:35:00". Tomorrow uses the next
@@ -303,13 +303,13 @@ Public Class EasyShutDownScheduler
 						' at now and is refused below as passed.
 						If EasyShutDownSchedulerAtTimeTodayComboBox.Items.Count > 0 Then
 
-							ShutDownDateTime = Convert.ToDateTime(Now.ToString("yyyy-MM-dd") & " " & EasyShutDownSchedulerAtTimeTodayComboBox.GetItemText(EasyShutDownSchedulerAtTimeTodayComboBox.SelectedItem).ToString.ToLower & ":00")
+							ShutDownDateTime = Convert.ToDateTime(Now.ToString("yyyy-MM-dd") & " " & EasyShutDownSchedulerAtTimeTodayComboBox.GetItemText(EasyShutDownSchedulerAtTimeTodayComboBox.SelectedItem).ToLower & ":00")
 
 						End If
 
 					Else
 
-						ShutDownDateTime = Convert.ToDateTime(Now.AddDays(1).ToString("yyyy-MM-dd") & " " & EasyShutDownSchedulerAtTimeTomorrowComboBox.GetItemText(EasyShutDownSchedulerAtTimeTomorrowComboBox.SelectedItem).ToString.ToLower & ":00")
+						ShutDownDateTime = Convert.ToDateTime(Now.AddDays(1).ToString("yyyy-MM-dd") & " " & EasyShutDownSchedulerAtTimeTomorrowComboBox.GetItemText(EasyShutDownSchedulerAtTimeTomorrowComboBox.SelectedItem).ToLower & ":00")
 
 					End If
 
@@ -482,7 +482,7 @@ Public Class EasyShutDownScheduler
 		GloballyAccessibleInAtStatus = "in"
 		GloballyAccessibleMinutesOrHoursStatus = "minutes"
 		GloballyAccessibleTodayTomorrowStatus = "today"
-		GloballyAccessibleIWantToStatus = EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToString.ToLower
+		GloballyAccessibleIWantToStatus = EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToLower
 		GloballyAccessibleEasyShutDownSchedulerStartUpDateTime = Now
 
 	End Sub
@@ -525,7 +525,7 @@ Public Class EasyShutDownScheduler
 
 		If GloballyAccessibleIWantToStatus.ToLower <> "" Then
 
-			If EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToString.ToLower = "abort" Then
+			If EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToLower = "abort" Then
 
 				EasyShutDownSchedulerInAtComboBox.Enabled = False
 				EasyShutDownSchedulerInAtComboBox.Visible = False
@@ -561,7 +561,7 @@ Public Class EasyShutDownScheduler
 					EasyShutDownSchedulerInMinutesNumbersComboBox.SelectedIndex = 0
 					EasyShutDownSchedulerInMinutesNumbersComboBox.SelectedValue = "1"
 
-					GloballyAccessibleIWantToStatus = EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToString.ToLower
+					GloballyAccessibleIWantToStatus = EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToLower
 					GloballyAccessibleInAtStatus = "in"
 					GloballyAccessibleMinutesOrHoursStatus = "minutes"
 					GloballyAccessibleTodayTomorrowStatus = "today"
@@ -573,7 +573,7 @@ Public Class EasyShutDownScheduler
 		
 		End If
 
-		GloballyAccessibleIWantToStatus = EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToString.ToLower
+		GloballyAccessibleIWantToStatus = EasyShutDownSchedulerIWantToComboBox.GetItemText(EasyShutDownSchedulerIWantToComboBox.SelectedItem).ToLower
 
 	End Sub
 
@@ -604,7 +604,7 @@ Public Class EasyShutDownScheduler
 
 		If EasyShutDownSchedulerTodayOrTomorrowComboBox.Enabled = True Then
 
-			If EasyShutDownSchedulerTodayOrTomorrowComboBox.GetItemText(EasyShutDownSchedulerTodayOrTomorrowComboBox.SelectedItem).ToString.ToLower = "today" Then
+			If EasyShutDownSchedulerTodayOrTomorrowComboBox.GetItemText(EasyShutDownSchedulerTodayOrTomorrowComboBox.SelectedItem).ToLower = "today" Then
 
 				If GloballyAccessibleTodayTomorrowStatus.ToLower = "tomorrow" Then
 
@@ -720,7 +720,7 @@ Public Class EasyShutDownScheduler
 	''' </summary>
 	Private Sub EasyShutDownSchedulerInAtComboBox_SelectedIndexChange(ByVal Sender As Object, ByVal e As EventArgs) Handles EasyShutDownSchedulerInAtComboBox.SelectedIndexChanged
 
-		If EasyShutDownSchedulerInAtComboBox.GetItemText(EasyShutDownSchedulerInAtComboBox.SelectedItem).ToString.ToLower = "in" Then
+		If EasyShutDownSchedulerInAtComboBox.GetItemText(EasyShutDownSchedulerInAtComboBox.SelectedItem).ToLower = "in" Then
 
 			If GloballyAccessibleInAtStatus.ToLower = "at" Or GloballyAccessibleInAtStatus.ToLower = "" Then
 
@@ -848,7 +848,7 @@ Public Class EasyShutDownScheduler
 
 		If EasyShutDownSchedulerInMinutesOrHoursComboBox.Enabled = True Then
 
-			If EasyShutDownSchedulerInMinutesOrHoursComboBox.GetItemText(EasyShutDownSchedulerInMinutesOrHoursComboBox.SelectedItem).ToString.ToLower = "minutes" Then
+			If EasyShutDownSchedulerInMinutesOrHoursComboBox.GetItemText(EasyShutDownSchedulerInMinutesOrHoursComboBox.SelectedItem).ToLower = "minutes" Then
 
 				If GloballyAccessibleMinutesOrHoursStatus = "hours" Or GloballyAccessibleMinutesOrHoursStatus = "" Then
 
@@ -912,7 +912,7 @@ Public Class EasyShutDownScheduler
 			' lengths of "easyshutdownscheduler" and "easyshutdownscheduler.exe".
 			If GetCommandLineArgs(0).Length >= 21 Then
 
-				If GetCommandLineArgs(0).ToString.Trim.ToLower.Substring(GetCommandLineArgs(0).ToString.Trim.Length - 21, 21) = "easyshutdownscheduler" Then
+				If GetCommandLineArgs(0).Trim.ToLower.Substring(GetCommandLineArgs(0).Trim.Length - 21, 21) = "easyshutdownscheduler" Then
 
 					GlobLocalExecutableFilename = "EasyShutDownScheduler.exe"
 
@@ -920,7 +920,7 @@ Public Class EasyShutDownScheduler
 
 					If GetCommandLineArgs(0).Length >= 25 Then
 
-						If GetCommandLineArgs(0).ToString.Trim.ToLower.Substring(GetCommandLineArgs(0).ToString.Trim.Length - 25, 25) = "easyshutdownscheduler.exe" Then
+						If GetCommandLineArgs(0).Trim.ToLower.Substring(GetCommandLineArgs(0).Trim.Length - 25, 25) = "easyshutdownscheduler.exe" Then
 
 							GlobLocalExecutableFilename = "EasyShutDownScheduler.exe"
 
@@ -948,7 +948,7 @@ Public Class EasyShutDownScheduler
 
 				If GlobLocalExecutableFilename.Trim.ToLower = "easyshutdownscheduler.exe" Then
 
-					If Process.GetCurrentProcess.ProcessName.ToString.ToLower = "easyshutdownscheduler" Then
+					If Process.GetCurrentProcess.ProcessName.ToLower = "easyshutdownscheduler" Then
 
 						' The count includes this process, so 1 means no other copy is running.
 						If Process.GetProcessesByName(Diagnostics.Process.GetCurrentProcess.ProcessName).Length = 1 Then
