@@ -43,20 +43,20 @@ Public Class EasyShutDownScheduler
 
 			If GlobalLibraryDLL.IsUNCPathValid(System.Reflection.Assembly.GetExecutingAssembly.Location) = True Then
 
-				Dim GloballyAccessibleUNCPathFullServerFilePath As String = GlobalLibraryDLL.GetFullServerFilePathForUNCPath(System.Reflection.Assembly.GetExecutingAssembly.Location)
+				Dim GlobLocalUNCPathFullServerFilePath As String = GlobalLibraryDLL.GetFullServerFilePathForUNCPath(System.Reflection.Assembly.GetExecutingAssembly.Location)
 
-				If GloballyAccessibleUNCPathFullServerFilePath IsNot Nothing AndAlso GloballyAccessibleUNCPathFullServerFilePath <> "" Then
+				If GlobLocalUNCPathFullServerFilePath IsNot Nothing AndAlso GlobLocalUNCPathFullServerFilePath <> "" Then
 
-					If GlobalLibraryDLL.IsFilePathValid(GloballyAccessibleUNCPathFullServerFilePath) = True Then
+					If GlobalLibraryDLL.IsFilePathValid(GlobLocalUNCPathFullServerFilePath) = True Then
 
-						If GlobalLibraryDLL.DoesFileExistAtFullServerFilePath(GloballyAccessibleUNCPathFullServerFilePath) = True Then
+						If GlobalLibraryDLL.DoesFileExistAtFullServerFilePath(GlobLocalUNCPathFullServerFilePath) = True Then
 
 							' Your Executing Location uses a UNC Path, you're using a computer on the same
 							' domain to execute this program, and the file exists.
 
 							Try
 
-								Me.Icon = Icon.ExtractAssociatedIcon(GloballyAccessibleUNCPathFullServerFilePath)
+								Me.Icon = Icon.ExtractAssociatedIcon(GlobLocalUNCPathFullServerFilePath)
 
 							Catch AnotherExtractAssociatedIconException As Exception
 
